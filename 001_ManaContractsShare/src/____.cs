@@ -11,6 +11,7 @@ namespace Mana.Contracts.Share
         nextEnd = 1,
         nextContinue = 2,
         nextRetry = 4,
+        endAll = nextEnd, continueNext = nextContinue, retryAgain = nextRetry,
     }
 
     /// <summary>
@@ -23,6 +24,9 @@ namespace Mana.Contracts.Share
         resultFail = 4,
         resultSuccess = 8,
         resultDoNothing = 16,
+        Success = resultSuccess, SuccessResult = resultSuccess, mSuccess = resultSuccess,
+        Fail = resultFail, FailResult = resultFail, mFailed = resultFail,
+        DoNothing = resultDoNothing, DoNothingResult = resultDoNothing, mDoNothing = resultDoNothing, Unknown = resultDoNothing,
     };
 
     [Serializable]
@@ -31,6 +35,7 @@ namespace Mana.Contracts.Share
         resultLater = 2,
         resultOK = 8,
         resultCancel = 16,
+        OK = resultOK, mOK = resultOK, Cancel = resultCancel, mCancel = resultCancel, mLater = resultLater, none = resultLater,
     };
 
     [Serializable]
@@ -39,6 +44,7 @@ namespace Mana.Contracts.Share
         resultEnd = 1,
         resultContinue = 2,
         resultRetry = 4,
+        mEnd = resultEnd, EndProcess = resultEnd, mContinue = resultContinue, continueNext = resultContinue, mRetry = resultRetry,
     }
 
     [Serializable]
@@ -50,5 +56,7 @@ namespace Mana.Contracts.Share
         resultUnknown = 2,
         resultYes = 8,
         resultNo = 16,
+        Yes = resultYes, isYes = resultYes, mYes = resultYes, No = resultNo, isNo = resultNo, mNo = resultNo,
+        Unknown = resultUnknown, doesNothing = resultUnknown, mError = resultUnknown,
     };
 }

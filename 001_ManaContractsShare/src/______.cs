@@ -99,4 +99,25 @@ namespace Mana.Contracts.Share
         /// </summary>
         ISuccessFailResult<TValue2> toISuccessFailResult<TValue2>(TValue2 pValue);
     }
+
+    /// <summary>
+    /// The success/fail result whose payload is an int.
+    /// </summary>
+    public interface ISuccessFailResult : ISuccessFailResult<int>
+    {
+    }
+
+    /// <summary>
+    /// Fixes the outcome to EMYesNo and the status to EMNextStep, leaving only the payload type open.
+    /// </summary>
+    public interface IYesNoResult<TValue> : IFunctionResult<EMYesNo, EMNextStep, TValue>
+    {
+    }
+
+    /// <summary>
+    /// The yes/no result whose payload is an int.
+    /// </summary>
+    public interface IYesNoResult : IYesNoResult<int>
+    {
+    }
 }
