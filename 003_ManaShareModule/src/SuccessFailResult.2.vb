@@ -92,6 +92,16 @@ Public Class SuccessFailResult(Of TValue)
         End If
     End Sub
 
+    Public Function isFail() As Boolean
+        Return mResult = EMSuccessFail.fail
+    End Function
+
+    Public ReadOnly Property isSuccess As Boolean
+        Get
+            Return mResult = EMSuccessFail.success
+        End Get
+    End Property
+
     Public Shared Function doFuncListSimpleWhenSuccess(
             ByVal ParamArray pNextHandler As Func(Of SuccessFailResult(Of TValue))()) _
             As SuccessFailResult(Of TValue)

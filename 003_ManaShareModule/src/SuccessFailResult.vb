@@ -400,7 +400,7 @@ Public Class SuccessFailResult
                                         pSuccessHandler As Func(Of SuccessFailResult)) As SuccessFailResult
 
 #Disable Warning BC42016 ' 转换 从 "Mana.ShareModule.SuccessFailResult" 到 "Mana.ShareModule.SuccessFailResult(Of Integer)"。
-        Return SuccessFailResult(Of Integer).FuncThenFunc(pPrevResult, pSuccessHandler)
+        Return SuccessFailResult(Of Integer).FuncThenSuccessFunc(pPrevResult, pSuccessHandler)
 #Enable Warning BC42016 ' 转换 从 "Mana.ShareModule.SuccessFailResult" 到 "Mana.ShareModule.SuccessFailResult(Of Integer)"。
     End Function
 
