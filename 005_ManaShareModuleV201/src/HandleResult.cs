@@ -1,4 +1,6 @@
 using System;
+using Mana.Contracts.Share;
+using Mana.ShareModule;
 using Newtonsoft.Json;
 
 namespace Mana.ShareModuleV201

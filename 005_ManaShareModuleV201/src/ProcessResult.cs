@@ -1,4 +1,7 @@
 using System;
+using Mana.Contracts.Share;
+using Mana.ShareModule;
+using EMProcessResult = Mana.Contracts.Share.EMEndContinue;
 using Newtonsoft.Json;
 
 namespace Mana.ShareModuleV201
@@ -11,7 +14,7 @@ namespace Mana.ShareModuleV201
     [Serializable()]
     [JsonObject(MemberSerialization.OptIn)]
     public class ProcessResult
-        :ProcessResult<int>
+        :NextStepResult<int>
     {
         /// <summary>
         /// Shared defaults. The getters below replace one only when its mInfo has been set.

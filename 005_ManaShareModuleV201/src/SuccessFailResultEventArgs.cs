@@ -1,4 +1,5 @@
 using System;
+using Mana.ShareModule;
 
 namespace Mana.ShareModuleV201
 {

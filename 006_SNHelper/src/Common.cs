@@ -1,3 +1,4 @@
+using Mana.ShareModule;
 using Mana.ShareModuleV201;
 using System;
 using System.Threading;
@@ -70,7 +71,7 @@ namespace SNHelper
                 {
                     // An existing table is not an error. The result still carries the table, so
                     // callers can use it either way.
-                    return SuccessFailResult<CloudTable>.createDoNothingResult(table);
+                    return SuccessFailResult<CloudTable>.createDoNothing(table, string.Empty);
                 }
             }
             catch (Exception ex)
@@ -86,7 +87,7 @@ namespace SNHelper
         public static async Task<YesNoResult> CheckTableExistAsync(string pStorageConnectionString, string pTableName, IProgress<string> pProgress, CancellationTokenSource pCTS)
         {
             var lAccountResult = CreateStorageAccountFromConnectionString(pStorageConnectionString);
-            if (!lAccountResult.isSuccess) return YesNoResult.createUnknownResult(lAccountResult.mInfo);
+            if (!lAccountResult.isSuccess) return YesNoResult.createUnknown(lAccountResult.mInfo);
             CloudTableClient tableClient = lAccountResult.mValue.CreateCloudTableClient(new TableClientConfiguration());
             CloudTable table = tableClient.GetTableReference(pTableName);
             try
@@ -104,7 +105,7 @@ namespace SNHelper
             }
             catch (Exception ex)
             {
-                return YesNoResult.createUnknownResult(ex.Message);
+                return YesNoResult.createUnknown(ex.Message);
             }
         }
 

@@ -1,5 +1,6 @@
 using System;
 using System.Runtime.InteropServices;
+using Mana.ShareModule;
 using Mana.ShareModuleV201;
 namespace SNHelper
 {
