@@ -30,7 +30,7 @@ namespace Mana.Multilingual
                 var result = EMLanguage.cn;
                 // Enum.TryParse ignores case here and also accepts numeric text, so "EN" and "2"
                 // both give en.
-                Enum.TryParse(mLanguage,true, out result);
+                if (!Enum.TryParse(mLanguage,true, out result)) result = EMLanguage.cn;
                 return result;
             }
             set

@@ -893,7 +893,7 @@ Public Class SuccessFailResult
         ' Cast needs a non-Nothing list. Each item already derives from SuccessFailResult(Of
         ' Integer), so the element cast itself cannot fail, and ToArray copies the items into a
         ' new array.
-        Return SuccessFailResult(Of Integer).filtrateFailResult(pResultArray.Cast(Of SuccessFailResult(Of Integer)).ToArray)
+        Return If(TryCast(SuccessFailResult(Of Integer).filtrateFailResult(pResultArray.Cast(Of SuccessFailResult(Of Integer)).ToArray), SuccessFailResult), mDoNothing)
 
 
     End Function
@@ -901,25 +901,25 @@ Public Class SuccessFailResult
     Public Shared Shadows Function filtrateFailResult(ParamArray pResultArray() As SuccessFailResult) As SuccessFailResult
         ' Array covariance lets this SuccessFailResult array be passed where SuccessFailResult(Of
         ' Integer) elements are expected, without a copy.
-        Return SuccessFailResult(Of Integer).filtrateFailResult(pResultArray)
+        Return If(TryCast(SuccessFailResult(Of Integer).filtrateFailResult(pResultArray), SuccessFailResult), mDoNothing)
     End Function
     '------------------------------------------------------------------------------------------------
     '  filtrateFailOrSuccessResult:
     '  过滤掉所有Fail和Success结果 返回Nothing结果
     '------------------------------------------------------------------------------------------------
     Public Shared Function filtrateFailOrSuccessResult(ParamArray pResultArray() As SuccessFailResult) As SuccessFailResult
-        Return SuccessFailResult(Of Integer).filtrateFailOrSuccessResult(pResultArray)
+        Return If(TryCast(SuccessFailResult(Of Integer).filtrateFailOrSuccessResult(pResultArray), SuccessFailResult), mDoNothing)
 
 
     End Function
 
     Public Shared Function filtrateFailOrNothingResult(ParamArray pResultArray() As SuccessFailResult) As SuccessFailResult
-        Return SuccessFailResult(Of Integer).filtrateFailOrNothingResult(pResultArray)
+        Return If(TryCast(SuccessFailResult(Of Integer).filtrateFailOrNothingResult(pResultArray), SuccessFailResult), mDoNothing)
 
     End Function
     Public Shared Shadows Function filtrateSuccessResult(ParamArray pResultArray() As SuccessFailResult) As SuccessFailResult
 
-        Return SuccessFailResult(Of Integer).filtrateSuccessResult(pResultArray)
+        Return If(TryCast(SuccessFailResult(Of Integer).filtrateSuccessResult(pResultArray), SuccessFailResult), mDoNothing)
 
     End Function
     Public Shadows Function collectSubItemListAnySuccess() As SuccessFailResult

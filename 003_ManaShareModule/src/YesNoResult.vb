@@ -190,7 +190,7 @@ Public Class YesNoResult
     Public Overloads Shared Function doFuncListSimple(ParamArray pNextHandler() As Func(Of YesNoResult)) As YesNoResult
         Debug.Assert(pNextHandler IsNot Nothing, "执行doFuncListSimple的参数不能为Null")
         Debug.Assert(pNextHandler.Count > 0, "执行doFuncListSimple的参数不能为空")
-        Return CType(YesNoResult(Of Integer).doFuncListSimple(pNextHandler), YesNoResult)
+        Return If(TryCast(YesNoResult(Of Integer).doFuncListSimple(pNextHandler), YesNoResult), mUnknownResult)
     End Function
 
     ''' <summary>

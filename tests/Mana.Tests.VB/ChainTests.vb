@@ -289,6 +289,7 @@ Public Class ChainTests
         Assert.Same(lPlainSuccess, SuccessFailResult.filtrateSuccessResult(lPlainFail, lPlainSuccess))
         Assert.Same(lPlainFail, SuccessFailResult.filtrateFailOrSuccessResult(SuccessFailResult.createDoNothing("n"), lPlainFail))
         Assert.Same(lPlainFail, SuccessFailResult.filtrateFailOrNothingResult(lPlainSuccess, lPlainFail))
+        Assert.Equal(EMSuccessFail.resultDoNothing, SuccessFailResult.filtrateFailResult().mResult)
     End Sub
 
     Private Shared Function withSubItems(ParamArray pItems() As SuccessFailResult) As SuccessFailResult

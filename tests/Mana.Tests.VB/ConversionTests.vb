@@ -126,6 +126,7 @@ Public Class ConversionTests
         Assert.Equal(EMYesNo.resultUnknown, lSeen(0).mResult)
         Assert.Equal("y", lSeen(1).mInfo)
         Assert.Same(lNo, YesNoResult.doFuncListSimple(Function() YesNoResult.mYes, Function() lNo))
+        Assert.Equal(EMYesNo.resultUnknown, YesNoResult.doFuncListSimple(New Func(Of YesNoResult)() {Nothing}).mResult)
         Dim lTypedNo As YesNoResult(Of Integer) = YesNoResult(Of Integer).createNo(1)
         Assert.Same(lTypedNo, YesNoResult(Of Integer).doFuncListSimple(Function() lTypedNo, Function() YesNoResult(Of Integer).mYes))
         Assert.Same(lNo, YesNoResult.filtrateNoResult(YesNoResult.mYes, YesNoResult.mUnknown, lNo))

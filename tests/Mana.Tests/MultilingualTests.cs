@@ -96,6 +96,7 @@ namespace Mana.Tests
         {
             var config = new MultilingualConfig { mLanguage = "EN" };
             Assert.Equal(EMLanguage.en, config.mLanguageEM);
+            Assert.Equal(EMLanguage.cn, new MultilingualConfig { mLanguage = "fr" }.mLanguageEM);
             config.mLanguageEM = EMLanguage.en;
             Assert.False(config.mChanged);
             config.mLanguageEM = 0;
