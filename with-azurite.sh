@@ -5,7 +5,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 [ -x node_modules/.bin/azurite-table ] || npm ci --no-audit --no-fund
 node_modules/.bin/azurite-table --inMemoryPersistence --skipApiVersionCheck --disableProductStyleUrl \
-  --tableHost 127.0.0.1 --tablePort 10002 --silent &
+  --tableHost 127.0.0.1 --tablePort 10002 --silent >/dev/null &
 azurite=$!
 trap 'kill "$azurite" 2>/dev/null || true' EXIT
 for _ in $(seq 1 60); do
