@@ -390,7 +390,8 @@ Public Class NextStepResult(Of TValue)
     ''' Progress starts at pMin, the same as in the non-generic progress constructor.
     ''' </summary>
     Public Sub New(ByVal pResult As EMEndContinue, ByVal pValue As String, ByVal pMax As Integer, ByVal pMin As Integer)
-        Me.New(pResult, pValue)
+        Me.New(pResult)
+        mInfo = pValue
         mMax = pMax
         mMin = pMin
         mStep = pMin

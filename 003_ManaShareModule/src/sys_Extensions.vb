@@ -136,7 +136,7 @@ Public Class SupportResource
         Try
             If Not pNameRes.StartsWith("r", StringComparison.CurrentCultureIgnoreCase) Then Return pNameRes
             Dim rm As ResourceManager = New ResourceManager(pType.FullName, pType.Assembly)
-            Return rm.GetString(pNameRes, System.Threading.Thread.CurrentThread.CurrentUICulture)
+            Return If(rm.GetString(pNameRes, System.Threading.Thread.CurrentThread.CurrentUICulture), pDefaultValue)
         Catch ex As Exception
             Throw ex
         End Try

@@ -127,7 +127,7 @@ namespace Mana.SNHelper
                     return SuccessFailResult<byte[]>.createFail(string.Format("SN file size does not meet requirements [{0}]", pLength));
                 }
                 byte[] bytes = new byte[pLength];
-                Status = dogfile.Read(bytes, 0, bytes.Length);
+                Status = dogfile.Read(bytes, (int)pBegin, bytes.Length);
                 if (Status != DogStatus.StatusOk)
                 {
                     SuccessFailResult<byte[]> result2 = SuccessFailResult<byte[]>.createFail(string.Format("Failed to read SN file,ErrCode{0}",Status));

@@ -19,6 +19,11 @@ Public Class InfoTests
         lProgress.addStep(5)
         Assert.Equal(10, lProgress.mStep)
         Assert.Equal(1, lArrived)
+        Dim lTyped As New NextStepResult(Of String)(EMEndContinue.mContinue, "load rows", 8, 1)
+        Assert.Equal(EMEndContinue.resultContinue, lTyped.mResult)
+        Assert.Equal("load rows", lTyped.mInfo)
+        Assert.Equal(8, lTyped.mMax)
+        Assert.Equal(1, lTyped.mStep)
     End Sub
 #Enable Warning BC40008
 

@@ -16,6 +16,7 @@ Public Class ResourceTests
         Assert.Null(SupportResource.getStringFromResByTypeWithBeginR(GetType(TestResources), "rMissing"))
         Assert.Equal("Blue", SupportResource.getStringFromResByTypeWithBeginR(GetType(TestResources), "rBlue", "d"))
         Assert.Equal("Title", SupportResource.getStringFromResByTypeWithBeginR(GetType(TestResources), "Title", "d"))
+        Assert.Equal("d", SupportResource.getStringFromResByTypeWithBeginR(GetType(TestResources), "rMissing", "d"))
     End Sub
 
     <Fact>

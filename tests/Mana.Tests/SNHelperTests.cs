@@ -21,6 +21,7 @@ namespace Mana.SNHelper.Tests
                 Assert.True(read.isSuccess);
                 Assert.Equal("SN-123", read.mValue);
                 Assert.Equal("SN-123".ToCharArray(), dog.readDogChar(0, 6).mValue);
+                Assert.Equal("123", dog.readDogStr(3, 3).mValue);
             }
             using (var dog = new SuperDog())
             {
@@ -42,6 +43,7 @@ namespace Mana.SNHelper.Tests
                 var read = dog.readDogStr(0, 1000);
                 Assert.True(read.isFail());
                 Assert.Equal("SN file size does not meet requirements [1000]", read.mInfo);
+                Assert.Equal("Failed to read SN file,ErrCodeBeyondFileEnd", dog.readDog(120, 16).mInfo);
                 var nullData = dog.writeDog(null);
                 Assert.StartsWith("Failed to write SN file:", nullData.mInfo);
             }
