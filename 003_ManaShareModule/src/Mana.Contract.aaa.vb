@@ -209,14 +209,13 @@ Public Class NextStepResult
     End Property
 
     ''' <summary>
-    ''' The cached instance is shared by every caller. A caller that sets its info changes what
-    ''' the others see until the next read of this property swaps in a fresh one. Here only a
-    ''' non-empty mInfo triggers the swap, so a changed mResult or mStatus stays on the shared
-    ''' instance.
+    ''' The cached instance is shared by every caller. A caller that sets its info, mResult or
+    ''' mStatus changes what the others see until the next read of this property swaps in a
+    ''' fresh one.
     ''' </summary>
     Public Shared ReadOnly Property mContinue As NextStepResult
         Get
-            If Not String.IsNullOrEmpty(_ContinueResult.mInfo) Then
+            If Not String.IsNullOrEmpty(_ContinueResult.mInfo) OrElse _ContinueResult.mResult <> EMEndContinue.mContinue OrElse _ContinueResult.mStatus <> EMSuccessFail.mSuccess Then
                 _ContinueResult = New NextStepResult(EMEndContinue.mContinue, EMSuccessFail.mSuccess)
             End If
 
@@ -231,13 +230,13 @@ Public Class NextStepResult
     End Property
 
     ''' <summary>
-    ''' The cache is rebuilt when the shared instance has gained info or its mResult has been
-    ''' changed. Other fields, such as mStatus or mException, are not checked. References
+    ''' The cache is rebuilt when the shared instance has gained info or its mResult or mStatus
+    ''' has been changed. Other fields, such as mException, are not checked. References
     ''' already handed out keep pointing at the old instance.
     ''' </summary>
     Public Shared ReadOnly Property mEnd As NextStepResult
         Get
-            If Not String.IsNullOrEmpty(_EndResult.mInfo) OrElse _EndResult.mResult <> EMEndContinue.mEnd Then
+            If Not String.IsNullOrEmpty(_EndResult.mInfo) OrElse _EndResult.mResult <> EMEndContinue.mEnd OrElse _EndResult.mStatus <> EMSuccessFail.mSuccess Then
                 _EndResult = New NextStepResult(EMEndContinue.mEnd, EMSuccessFail.mSuccess)
             End If
 
@@ -246,12 +245,11 @@ Public Class NextStepResult
     End Property
 
     ''' <summary>
-    ''' Only a non-empty mInfo causes a fresh instance; a changed mResult or mStatus survives on
-    ''' the shared one.
+    ''' A non-empty mInfo or a changed mResult or mStatus causes a fresh instance.
     ''' </summary>
     Public Shared ReadOnly Property mRetryResult As NextStepResult 'because modify member, can not be a static
         Get
-            If Not String.IsNullOrEmpty(_RetryResult.mInfo) Then
+            If Not String.IsNullOrEmpty(_RetryResult.mInfo) OrElse _RetryResult.mResult <> EMEndContinue.mRetry OrElse _RetryResult.mStatus <> EMSuccessFail.mSuccess Then
                 _RetryResult = New NextStepResult(EMEndContinue.mRetry, EMSuccessFail.mSuccess)
             End If
 
@@ -260,12 +258,11 @@ Public Class NextStepResult
     End Property
 
     ''' <summary>
-    ''' Only a non-empty mInfo causes a fresh instance; a changed mResult or mStatus survives on
-    ''' the shared one.
+    ''' A non-empty mInfo or a changed mResult or mStatus causes a fresh instance.
     ''' </summary>
     Public Shared ReadOnly Property mEndDoNothingResult As NextStepResult 'because modify member, can not be a static
         Get
-            If Not String.IsNullOrEmpty(_EndDoNothingResult.mInfo) Then
+            If Not String.IsNullOrEmpty(_EndDoNothingResult.mInfo) OrElse _EndDoNothingResult.mResult <> EMEndContinue.mEnd OrElse _EndDoNothingResult.mStatus <> EMSuccessFail.mDoNothing Then
                 _EndDoNothingResult = New NextStepResult(EMEndContinue.mEnd, EMSuccessFail.mDoNothing)
             End If
 
@@ -405,9 +402,9 @@ Public Class NextStepResult(Of TValue)
 
     Public Shared ReadOnly Property mContinue As NextStepResult(Of TValue)
         Get
-            ' Rebuilt when info was added or mResult was changed on the shared instance;
-            ' mStatus and mValue are not checked.
-            If Not String.IsNullOrEmpty(_ContinueResult.mInfo) OrElse _ContinueResult.mResult <> EMEndContinue.mContinue Then
+            ' Rebuilt when info was added or mResult or mStatus was changed on the shared
+            ' instance; mValue is not checked.
+            If Not String.IsNullOrEmpty(_ContinueResult.mInfo) OrElse _ContinueResult.mResult <> EMEndContinue.mContinue OrElse _ContinueResult.mStatus <> EMSuccessFail.mSuccess Then
                 _ContinueResult = New NextStepResult(Of TValue)(EMEndContinue.mContinue, EMSuccessFail.mSuccess)
             End If
 
@@ -417,9 +414,9 @@ Public Class NextStepResult(Of TValue)
 
     Public Shared ReadOnly Property mEndResult As NextStepResult(Of TValue) 'because modify member, can not be a static
         Get
-            ' Only a non-empty mInfo causes a fresh instance; a changed mResult, mStatus or
-            ' mValue survives on the shared one.
-            If Not String.IsNullOrEmpty(_EndResult.mInfo) Then
+            ' A non-empty mInfo or a changed mResult or mStatus causes a fresh instance; a
+            ' changed mValue survives on the shared one.
+            If Not String.IsNullOrEmpty(_EndResult.mInfo) OrElse _EndResult.mResult <> EMEndContinue.mEnd OrElse _EndResult.mStatus <> EMSuccessFail.mSuccess Then
                 _EndResult = New NextStepResult(Of TValue)(EMEndContinue.mEnd, EMSuccessFail.mSuccess)
             End If
 
@@ -756,8 +753,8 @@ Public Class OKCancelResult(Of TValue)
         Return New OKCancelResult(Of TValue)(EMOKCancel.mOK, pValue)
     End Function
 
-    Public Shared Function createLater(ByVal pInfo As String) As OKCancelResult
-        Return New OKCancelResult(EMOKCancel.mLater, pInfo)
+    Public Shared Function createLater(ByVal pInfo As String) As OKCancelResult(Of TValue)
+        Return New OKCancelResult(Of TValue)(EMOKCancel.mLater, pInfo)
     End Function
 
     ''' <summary>

@@ -516,8 +516,12 @@ Public Class SuccessFailResult
         If pPrevResult.mResult = EMSuccessFail.SuccessResult Then
             If pSuccessHandler Is Nothing Then Return pPrevResult
             Dim _Result As SuccessFailResult = pSuccessHandler.Invoke(pValue1)
-            ' The success handler's result is returned as is, even on failure, and pFailHandler is
-            ' not called for it.
+            If _Result.mResult = EMSuccessFail.SuccessResult Then
+                Return _Result
+            End If
+            If pFailHandler IsNot Nothing Then
+                Return pFailHandler.Invoke()
+            End If
             Return _Result
         Else
             If pPrevResult.mResult <> EMSuccessFail.SuccessResult Then

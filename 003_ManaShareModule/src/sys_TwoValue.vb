@@ -142,10 +142,13 @@ Public Class ValueObject(Of T)
         If Not pOther Is Nothing Then
             If (mValue Is Nothing AndAlso pOther.mValue Is Nothing) Then
                 Return 0
+            ElseIf mValue Is Nothing Then
+                ' A null value sorts after a set one, as a null pOther does.
+                Return 1
+            ElseIf pOther.mValue Is Nothing Then
+                Return -1
             ElseIf IsNumeric(mValue) AndAlso IsNumeric(pOther.mValue) Then
-                ' The difference is rounded to Integer. Values 1.2 and 1.0 differ by 0.2,
-                ' which CInt turns into 0, so they compare as equal.
-                Return CInt(Val(mValue) - Val(pOther.mValue))
+                Return Val(mValue).CompareTo(Val(pOther.mValue))
             Else
                 ' Values that are not numeric compare by their ToString text with
                 ' culture-sensitive ordering.

@@ -149,15 +149,15 @@ namespace Mana.ShareModuleV201
         }
 
         /// <summary>
-        /// If a caller wrote info into the shared instance, a fresh one replaces it before it is
-        /// returned. Other mutations, such as the value, status or extend data, are not detected
-        /// and stay shared.
+        /// If a caller wrote info into the shared instance or changed its mResult, a fresh one
+        /// replaces it before it is returned. Other mutations, such as the value, status or extend
+        /// data, are not detected and stay shared.
         /// </summary>
         public static HandleInfoResult<T> mOKResult
         {
             get
             {
-                if (!string.IsNullOrEmpty(_OKResult.mInfo))
+                if (!string.IsNullOrEmpty(_OKResult.mInfo) || _OKResult.mResult != EMHandleResult.handleOK)
                 {
                     _OKResult = new HandleInfoResult<T>(EMHandleResult.handleOK);
                 }
@@ -170,7 +170,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_FailResult.mInfo))
+                if (!string.IsNullOrEmpty(_FailResult.mInfo) || _FailResult.mResult != EMHandleResult.handleFail)
                 {
                     _FailResult = new HandleInfoResult<T>(EMHandleResult.handleFail);
                 }

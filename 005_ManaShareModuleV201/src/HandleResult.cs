@@ -75,14 +75,14 @@ namespace Mana.ShareModuleV201
         }
 
         /// <summary>
-        /// A shared instance is reissued only when its mInfo is not empty. Changes to the value or
-        /// status persist across callers.
+        /// A shared instance is reissued when its mInfo is not empty or its mResult changed.
+        /// Changes to the value or status persist across callers.
         /// </summary>
         public static HandleResult<TValue> mOKResult
         {
             get
             {
-                if (!string.IsNullOrEmpty(_OKResult.mInfo))
+                if (!string.IsNullOrEmpty(_OKResult.mInfo) || _OKResult.mResult != EMHandleResult.handleOK)
                 {
                     _OKResult = new HandleResult<TValue>(EMHandleResult.handleOK);
                 }
@@ -95,7 +95,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_FailResult.mInfo))
+                if (!string.IsNullOrEmpty(_FailResult.mInfo) || _FailResult.mResult != EMHandleResult.handleFail)
                 {
                     _FailResult = new HandleResult<TValue>(EMHandleResult.handleFail);
                 }
@@ -109,7 +109,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_CancelResult.mInfo))
+                if (!string.IsNullOrEmpty(_CancelResult.mInfo) || _CancelResult.mResult != EMHandleResult.handleCancel)
                 {
                     _CancelResult = new HandleResult<TValue>(EMHandleResult.handleCancel);
                 }
@@ -224,14 +224,14 @@ namespace Mana.ShareModuleV201
         }
 
         /// <summary>
-        /// The shared instance is replaced only if someone put info on it. Other changes stay
-        /// shared.
+        /// The shared instance is replaced if someone put info on it or changed its mResult.
+        /// Other changes stay shared.
         /// </summary>
         public static HandleResult mOKResult
         {
             get
             {
-                if (!string.IsNullOrEmpty(_OKResult.mInfo))
+                if (!string.IsNullOrEmpty(_OKResult.mInfo) || _OKResult.mResult != EMHandleResult.handleOK)
                 {
                     _OKResult = new HandleResult(EMHandleResult.handleOK);
                 }
@@ -244,7 +244,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_FailResult.mInfo))
+                if (!string.IsNullOrEmpty(_FailResult.mInfo) || _FailResult.mResult != EMHandleResult.handleFail)
                 {
                     _FailResult = new HandleResult(EMHandleResult.handleFail);
                 }
@@ -258,7 +258,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_CancelResult.mInfo))
+                if (!string.IsNullOrEmpty(_CancelResult.mInfo) || _CancelResult.mResult != EMHandleResult.handleCancel)
                 {
                     _CancelResult = new HandleResult(EMHandleResult.handleCancel);
                 }

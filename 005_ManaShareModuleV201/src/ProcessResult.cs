@@ -17,7 +17,8 @@ namespace Mana.ShareModuleV201
         :NextStepResult<int>
     {
         /// <summary>
-        /// Shared defaults. The getters below replace one only when its mInfo has been set.
+        /// Shared defaults. The getters below replace one when its mInfo has been set or its
+        /// mResult or mStatus changed.
         /// </summary>
         private static ProcessResult _ContinueResult = new ProcessResult(EMProcessResult.resultContinue, EMSuccessFail.resultSuccess);
         private static ProcessResult _EndResult = new ProcessResult(EMProcessResult.resultEnd, EMSuccessFail.resultSuccess);
@@ -71,7 +72,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_ContinueResult.mInfo))
+                if (!string.IsNullOrEmpty(_ContinueResult.mInfo) || _ContinueResult.mResult != EMProcessResult.resultContinue || _ContinueResult.mStatus != EMSuccessFail.resultSuccess)
                 {
                     _ContinueResult = new ProcessResult(EMProcessResult.resultContinue, EMSuccessFail.resultSuccess);
                 }
@@ -84,7 +85,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_EndResult.mInfo))
+                if (!string.IsNullOrEmpty(_EndResult.mInfo) || _EndResult.mResult != EMProcessResult.resultEnd || _EndResult.mStatus != EMSuccessFail.resultSuccess)
                 {
                     _EndResult = new ProcessResult(EMProcessResult.resultEnd, EMSuccessFail.resultSuccess);
                 }
@@ -97,7 +98,7 @@ namespace Mana.ShareModuleV201
         {
             get
             {
-                if (!string.IsNullOrEmpty(_EndDoNothingResult.mInfo))
+                if (!string.IsNullOrEmpty(_EndDoNothingResult.mInfo) || _EndDoNothingResult.mResult != EMProcessResult.resultEnd || _EndDoNothingResult.mStatus != EMSuccessFail.resultDoNothing)
                 {
                     _EndDoNothingResult = new ProcessResult(EMProcessResult.resultEnd, EMSuccessFail.resultDoNothing);
                 }

@@ -259,12 +259,12 @@ Public Class ChainTests
         lShown.mMsgShowed = True
         Assert.Same(lShown, SuccessFailResult.FuncThenFuncWithMsgBox(lShown, handler("s", lOnSuccess), Nothing))
         Assert.Same(lShown, SuccessFailResult.FuncThenFuncWithValueAndMsgBox(Of Integer)(lShown, Nothing, Nothing, 1))
-        Assert.Same(lOnFail, SuccessFailResult.FuncThenFuncWithValueAndMsgBox(Of Integer)(SuccessFailResult.mSuccess, Function(v) lOnFail, handler("f", lOnSuccess), 1))
+        Assert.Same(lOnSuccess, SuccessFailResult.FuncThenFuncWithValueAndMsgBox(Of Integer)(SuccessFailResult.mSuccess, Function(v) lOnFail, handler("f", lOnSuccess), 1))
         Dim lTypedShown As SuccessFailResult(Of String) = SuccessFailResult(Of String).createFail("shown")
         lTypedShown.mMsgShowed = True
         Assert.Same(lTypedShown, SuccessFailResult(Of String).FuncThenFuncWithMsgBox(lTypedShown, Nothing, Nothing))
         Assert.Same(lTypedShown, SuccessFailResult(Of String).FuncThenFuncWithValueAndMsgBox(Of Integer)(lTypedShown, Nothing, Nothing, 1))
-        Assert.Equal({"s", "f"}, mCalls)
+        Assert.Equal({"s", "f", "f"}, mCalls)
     End Sub
 #Enable Warning BC40000, BC40008
 

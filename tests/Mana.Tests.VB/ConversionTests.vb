@@ -147,6 +147,12 @@ Public Class ConversionTests
         Dim lSharedEnd As NextStepResult = NextStepResult.mEnd
         lSharedEnd.mResult = EMEndContinue.resultContinue
         Assert.Equal(EMEndContinue.resultEnd, NextStepResult.mEndResult.mResult)
+        NextStepResult.mContinue.mResult = EMEndContinue.resultEnd
+        Assert.Equal(EMEndContinue.resultContinue, NextStepResult.mContinueResult.mResult)
+        NextStepResult.mRetryResult.mStatus = EMSuccessFail.resultFail
+        Assert.Equal(EMSuccessFail.resultSuccess, NextStepResult.mRetryResult.mStatus)
+        NextStepResult(Of String).mEndResult.mStatus = EMSuccessFail.resultFail
+        Assert.Equal(EMSuccessFail.resultSuccess, NextStepResult(Of String).mEndResult.mStatus)
         Dim lSharedContinue As NextStepResult(Of String) = NextStepResult(Of String).mContinue
         lSharedContinue.mInfo = "changed"
         Assert.NotSame(lSharedContinue, NextStepResult(Of String).mContinueResult)
@@ -158,6 +164,8 @@ Public Class ConversionTests
         lSharedOK.mInfo = "changed"
         Assert.NotSame(lSharedOK, OKCancelResult.mOKResult)
         Assert.Equal(EMOKCancel.resultLater, OKCancelResult(Of Integer).mLater.mResult)
+        Dim lLater As OKCancelResult(Of String) = OKCancelResult(Of String).createLater("l")
+        Assert.Equal("l", lLater.mInfo)
     End Sub
 #Enable Warning BC40008
 End Class

@@ -17,10 +17,13 @@ Public Class ValueTests
     End Sub
 
     <Fact>
-    Sub valueObjectsCompareNumbersRoundedAndTextOrdinally()
-        Assert.Equal(0, New ValueObject(Of Double)("a", 1.2).CompareTo(New ValueObject(Of Double)("b", 1.0)))
-        Assert.True(New ValueObject(Of Double)("a", 1.2).Equals(New ValueObject(Of Double)("b", 1.0)))
-        Assert.Equal(3, New ValueObject(Of Integer)("a", 5).CompareTo(New ValueObject(Of Integer)("b", 2)))
+    Sub valueObjectsCompareNumbersByValueAndTextOrdinally()
+        Assert.True(New ValueObject(Of Double)("a", 1.2).CompareTo(New ValueObject(Of Double)("b", 1.0)) > 0)
+        Assert.False(New ValueObject(Of Double)("a", 1.2).Equals(New ValueObject(Of Double)("b", 1.0)))
+        Assert.True(New ValueObject(Of Integer)("a", 5).CompareTo(New ValueObject(Of Integer)("b", 2)) > 0)
+        Assert.True(New ValueObject(Of Long)("a", -3000000000L).CompareTo(New ValueObject(Of Long)("b", 0L)) < 0)
+        Assert.Equal(1, New ValueObject(Of String)("a", Nothing).CompareTo(New ValueObject(Of String)("b", "x")))
+        Assert.Equal(-1, New ValueObject(Of String)("a", "x").CompareTo(New ValueObject(Of String)("b", Nothing)))
         Assert.True(New ValueObject(Of String)("a", "b").CompareTo(New ValueObject(Of String)("b", "a")) > 0)
         Assert.Equal(-1, New ValueObject(Of String)("a", "b").CompareTo(Nothing))
         Dim lList As New List(Of ValueObject(Of Integer)) From {New ValueObject(Of Integer)("b", 1), New ValueObject(Of Integer)("a", 2)}

@@ -31,7 +31,7 @@ namespace Mana.ShareModuleV201.Tests
         }
 
         [Fact]
-        public void SharedHandleResultsAreRenewedOnceGivenInfo()
+        public void SharedHandleResultsAreRenewedOnceChanged()
         {
             var ok = HandleResult.mOKResult;
             Assert.Same(ok, HandleResult.mOKResult);
@@ -44,6 +44,8 @@ namespace Mana.ShareModuleV201.Tests
             var cancel = HandleResult<int>.mCancelResult;
             cancel.mInfo = "changed";
             Assert.True(string.IsNullOrEmpty(HandleResult<int>.mCancelResult.mInfo));
+            HandleResult.mOKResult.mResult = EMHandleResult.handleFail;
+            Assert.Equal(EMHandleResult.handleOK, HandleResult.mOKResult.mResult);
         }
 
 #pragma warning disable CS0618
@@ -65,7 +67,10 @@ namespace Mana.ShareModuleV201.Tests
             Assert.Equal(EMSuccessFail.resultDoNothing, shared.mStatus);
             shared.mInfo = "changed";
             Assert.NotSame(shared, ProcessResult.mEndDoNothingResult);
+            ProcessResult.mContinueResult.mResult = EMEndContinue.resultEnd;
             Assert.Equal(EMEndContinue.resultContinue, ProcessResult.mContinueResult.mResult);
+            ProcessResult.mEndResult.mStatus = EMSuccessFail.resultFail;
+            Assert.Equal(EMSuccessFail.resultSuccess, ProcessResult.mEndResult.mStatus);
         }
 #pragma warning restore CS0618
 
