@@ -29,8 +29,8 @@ namespace Mana.Multilingual
                 ///默认返回中文
                 var result = EMLanguage.cn;
                 // Enum.TryParse ignores case here and also accepts numeric text, so "EN" and "2"
-                // both give en.
-                if (!Enum.TryParse(mLanguage,true, out result)) result = EMLanguage.cn;
+                // both give en; a number that names no member gives the default.
+                if (!Enum.TryParse(mLanguage,true, out result) || !Enum.IsDefined(typeof(EMLanguage), result)) result = EMLanguage.cn;
                 return result;
             }
             set

@@ -97,6 +97,7 @@ namespace Mana.Tests
             var config = new MultilingualConfig { mLanguage = "EN" };
             Assert.Equal(EMLanguage.en, config.mLanguageEM);
             Assert.Equal(EMLanguage.cn, new MultilingualConfig { mLanguage = "fr" }.mLanguageEM);
+            Assert.Equal(EMLanguage.cn, new MultilingualConfig { mLanguage = "99" }.mLanguageEM);
             config.mLanguageEM = EMLanguage.en;
             Assert.False(config.mChanged);
             config.mLanguageEM = 0;
