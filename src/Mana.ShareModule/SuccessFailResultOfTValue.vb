@@ -521,11 +521,11 @@ Public Class SuccessFailResult(Of TValue)
     ''' <param name="pResultArray"></param>
     ''' <returns></returns>
     Public Shared Function filtrateSuccessResult(pResultArray As IList(Of SuccessFailResult(Of TValue))) As SuccessFailResult(Of TValue)
-        Return filtrateSuccessResultInnter(pResultArray)
+        Return filtrateSuccessResultInner(pResultArray)
     End Function
 
     Public Shared Function filtrateSuccessResult(ParamArray pResultArray As SuccessFailResult(Of TValue)()) As SuccessFailResult(Of TValue)
-        Return filtrateSuccessResultInnter(pResultArray)
+        Return filtrateSuccessResultInner(pResultArray)
     End Function
 
     ''' <summary>
@@ -533,7 +533,7 @@ Public Class SuccessFailResult(Of TValue)
     ''' doNothing. Example: [doNothing, fail A, fail B] gives fail A. An empty or Nothing list
     ''' yields the shared doNothing instance.
     ''' </summary>
-    Private Shared Function filtrateSuccessResultInnter(pResultArray As IList(Of SuccessFailResult(Of TValue))) As SuccessFailResult(Of TValue)
+    Private Shared Function filtrateSuccessResultInner(pResultArray As IList(Of SuccessFailResult(Of TValue))) As SuccessFailResult(Of TValue)
         If pResultArray Is Nothing OrElse pResultArray.Count <= 0 Then
             Return mDoNothing
         End If

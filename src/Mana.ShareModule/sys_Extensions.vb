@@ -171,8 +171,8 @@ Public Class SupportResource
                     If vMatch.Success Then
                         ' Strips the surrounding braces, for example "{Title}" becomes
                         ' "Title".
-                        Dim lIndexs As String = vMatch.Value.Substring(1, vMatch.Value.Length - 2)
-                        Dim lValue As String = rm.GetString(lIndexs, pResourceCulture)
+                        Dim lKey As String = vMatch.Value.Substring(1, vMatch.Value.Length - 2)
+                        Dim lValue As String = rm.GetString(lKey, pResourceCulture)
                         ' Replace changes every copy of the token, so a repeated token is
                         ' resolved once. When the key is missing, GetString returns Nothing
                         ' and Replace then removes the token.

@@ -64,8 +64,8 @@ Public Class ValueObject
         End Set
     End Property
 
-    Sub New(ByVal text1 As String, ByVal value1 As Object)
-        MyBase.New(text1, value1)
+    Sub New(ByVal pText As String, ByVal pValue As Object)
+        MyBase.New(pText, pValue)
     End Sub
 End Class
 

@@ -24,8 +24,8 @@ Public Class AssemblyHelper
         ' If there is at least one Product attribute
         If attributes.Length > 0 Then
             ' Select the first one
-            Dim titleAttribute As AssemblyProductAttribute = CType(attributes(0), System.Reflection.AssemblyProductAttribute)
-            Return titleAttribute.Product
+            Dim productAttribute As AssemblyProductAttribute = CType(attributes(0), System.Reflection.AssemblyProductAttribute)
+            Return productAttribute.Product
         End If
         ' If there was no Product attribute, return the assembly file name
         Return System.IO.Path.GetFileNameWithoutExtension(System.Reflection.Assembly.GetCallingAssembly().CodeBase)
