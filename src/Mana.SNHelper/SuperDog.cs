@@ -48,7 +48,7 @@ namespace Mana.SNHelper
             // library files.
             if (ds == DogStatus.NetDllBroken)
             {
-                result.appendInfo((":Library files may be missing?"));
+                result.appendInfo(":Library files may be missing?");
             }
             result.setCustomData(ds);
             return result;
@@ -169,8 +169,7 @@ namespace Mana.SNHelper
                 {
                     return result.toSuccessFailResult<string>();
                 }
-                string str = new string(result.mValue);
-                return result.toSuccessFailResult(str);
+                return result.toSuccessFailResult(new string(result.mValue));
             }
             catch (Exception ex)
             {

@@ -283,11 +283,9 @@ Public Class NextStepResult
     ''' is kept in mException.
     ''' </summary>
     Public Shared Function createEndResult(ByVal pStatus As EMSuccessFail, ByVal pException As Exception) As NextStepResult
-        Dim lNextStepResult As New NextStepResult(EMEndContinue.mEnd, pStatus, pException.Message) With {
+        Return New NextStepResult(EMEndContinue.mEnd, pStatus, pException.Message) With {
             .mException = pException
         }
-
-        Return lNextStepResult
     End Function
 
     Public Shared Function createContinueResult(ByVal pInfo As String) As NextStepResult
@@ -295,12 +293,10 @@ Public Class NextStepResult
     End Function
 
     Public Shared Function createContinueResult(ByVal pStatus As EMSuccessFail, ByVal pInfo As String) As NextStepResult
-        Dim lNextStepResult As New NextStepResult(EMEndContinue.mContinue) With {
+        Return New NextStepResult(EMEndContinue.mContinue) With {
             .mStatus = pStatus,
             .mInfo = pInfo
         }
-
-        Return lNextStepResult
     End Function
 
     Public Shared Function createRetryResult(ByVal pInfo As String) As NextStepResult
@@ -308,12 +304,10 @@ Public Class NextStepResult
     End Function
 
     Public Shared Function createRetryResult(ByVal pStatus As EMSuccessFail, ByVal pInfo As String) As NextStepResult
-        Dim lNextStepResult As New NextStepResult(EMEndContinue.mRetry) With {
+        Return New NextStepResult(EMEndContinue.mRetry) With {
             .mStatus = pStatus,
             .mInfo = pInfo
         }
-
-        Return lNextStepResult
     End Function
 
     ''' <summary>
@@ -432,12 +426,10 @@ Public Class NextStepResult(Of TValue)
     ''' A result built from a value alone is always marked mSuccess.
     ''' </summary>
     Public Shared Function createEndResult(ByVal pValue As TValue) As NextStepResult(Of TValue)
-        Dim lNextStepResult As New NextStepResult(Of TValue)(EMEndContinue.mEnd) With {
+        Return New NextStepResult(Of TValue)(EMEndContinue.mEnd) With {
             .mStatus = EMSuccessFail.mSuccess,
             .mValue = pValue
         }
-
-        Return lNextStepResult
     End Function
 
     Public Shared Function createEndResult(ByVal pStatus As EMSuccessFail, ByVal pValue As TValue) As NextStepResult(Of TValue)
@@ -449,24 +441,20 @@ Public Class NextStepResult(Of TValue)
     End Function
 
     Public Shared Function createContinueResult(ByVal pInfo As String) As NextStepResult(Of TValue)
-        Dim lNextStepResult As New NextStepResult(Of TValue)(EMEndContinue.mContinue) With {
+        Return New NextStepResult(Of TValue)(EMEndContinue.mContinue) With {
             .mStatus = EMSuccessFail.mSuccess,
             .mInfo = pInfo
         }
-
-        Return lNextStepResult
     End Function
 
     ''' <summary>
     ''' A result built from a value alone is always marked mSuccess.
     ''' </summary>
     Public Shared Function createContinueResult(ByVal pValue As TValue) As NextStepResult(Of TValue)
-        Dim lNextStepResult As New NextStepResult(Of TValue)(EMEndContinue.mContinue) With {
+        Return New NextStepResult(Of TValue)(EMEndContinue.mContinue) With {
             .mStatus = EMSuccessFail.mSuccess,
             .mValue = pValue
         }
-
-        Return lNextStepResult
     End Function
 
     Public Shared Function createContinueResult(ByVal pStatus As EMSuccessFail, ByVal pValue As TValue) As NextStepResult(Of TValue)

@@ -671,8 +671,6 @@ Public Class SuccessFailResult
 
 
 
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
     ''' <summary>
     ''' These are created when the type initializes. The getters above replace them if their info or
@@ -682,7 +680,6 @@ Public Class SuccessFailResult
     Private Shared _FailResult As New SuccessFailResult(EMSuccessFail.FailResult, String.Empty)
     Private Shared _DoNothingResult As New SuccessFailResult(EMSuccessFail.DoNothingResult, String.Empty)
 
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
 
 #Region "=========Add==========="
@@ -694,14 +691,12 @@ Public Class SuccessFailResult
     ''' <param name="pInfo"></param>
     ''' <returns></returns>
     ''' <remarks>暂时不允许与Success重叠</remarks>
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createDoNothingResult(pInfo As String) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.DoNothingResult, pInfo)
     End Function
     Public Shared Function createDoNothing() As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.DoNothingResult, String.Empty)
     End Function
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createDoNothing(pInfo As String) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.DoNothingResult, pInfo)
     End Function
@@ -725,12 +720,10 @@ Public Class SuccessFailResult
     Public Shared Function createFailResult(pInfo As String) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.FailResult, pInfo)
     End Function
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
     Public Shared Function createFail(pInfo As String) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.FailResult, pInfo)
     End Function
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createFail(pInfo As String, pErrCode As String) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.FailResult, pInfo) With {.mErrCode = pErrCode}
     End Function
@@ -778,7 +771,6 @@ Public Class SuccessFailResult
         End If
     End Function
 
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
     Public Shared Function createFailResult(pInfo As String, pException As Exception) As SuccessFailResult
         If pException IsNot Nothing Then
@@ -788,7 +780,6 @@ Public Class SuccessFailResult
             Return createFail(pInfo)
         End If
     End Function
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createFail(pInfo As String, pException As Exception) As SuccessFailResult
         If pException IsNot Nothing Then
             Return New SuccessFailResult(EMSuccessFail.FailResult, pInfo) With {.mException = pException}
@@ -804,7 +795,6 @@ Public Class SuccessFailResult
             Return createFail(pInfo, pErrCode)
         End If
     End Function
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
     ''' <summary>
     ''' 根据Exception创建一个FailResult, 若Exception不为Nothing，会自动报Exception的Message字符串拼接到Ex p Info和当中
@@ -822,7 +812,6 @@ Public Class SuccessFailResult
         End If
     End Function
 
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createExceptionFail(pInfo As String, pException As Exception) As SuccessFailResult
         If pException IsNot Nothing Then
             ' This builds the same text as createFailResultAutoConcat: pInfo, a colon, then the
@@ -843,11 +832,9 @@ Public Class SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.SuccessResult, pInfo)
     End Function
 
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createSuccess(pInfo As String) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.SuccessResult, pInfo)
     End Function
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createSuccessResult(pInfo As String, pNext As EMNextStep) As SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.SuccessResult, pInfo) With {.mStatus = pNext}
     End Function
@@ -856,15 +843,11 @@ Public Class SuccessFailResult
         Return New SuccessFailResult(EMSuccessFail.SuccessResult, pInfo) With {.mStatus = pNext}
     End Function
 
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
     Public Shared Function createSuccessResult(pNext As EMNextStep) As SuccessFailResult
-        Dim _Result As New SuccessFailResult(EMSuccessFail.SuccessResult) With {.mStatus = pNext}
-        Return _Result
+        Return New SuccessFailResult(EMSuccessFail.SuccessResult) With {.mStatus = pNext}
     End Function
 
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
 
     ''' <summary>
     ''' pResult is not checked, so SuccessResult is accepted here as well.
@@ -874,23 +857,18 @@ Public Class SuccessFailResult
         Return New SuccessFailResult(pResult, pInfo)
 
     End Function
-#Disable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createSuccess(pNext As EMNextStep) As SuccessFailResult
-        Dim _Result As New SuccessFailResult(EMSuccessFail.SuccessResult) With {.mStatus = pNext}
-        Return _Result
+        Return New SuccessFailResult(EMSuccessFail.SuccessResult) With {.mStatus = pNext}
     End Function
     ''' <summary>
     ''' An Integer argument binds here and sets mValue. Only an EMNextStep-typed argument reaches
     ''' the overload above that sets mStatus.
     ''' </summary>
     Public Shared Function createSuccess(pValue As Integer) As SuccessFailResult
-        Dim _Result As New SuccessFailResult(EMSuccessFail.SuccessResult) With {.mValue = pValue}
-        Return _Result
+        Return New SuccessFailResult(EMSuccessFail.SuccessResult) With {.mValue = pValue}
     End Function
-#Enable Warning BC42301 ' 参数的 XML 注释标记与参数名称不匹配。
     Public Shared Function createFail(pNext As EMNextStep) As SuccessFailResult
-        Dim _Result As New SuccessFailResult(EMSuccessFail.FailResult) With {.mStatus = pNext}
-        Return _Result
+        Return New SuccessFailResult(EMSuccessFail.FailResult) With {.mStatus = pNext}
     End Function
     Public Shared Shadows Function filtrateFailResult(pResultArray As IList(Of SuccessFailResult)) As SuccessFailResult
 

@@ -82,7 +82,7 @@ namespace SNHelper
                 {
                     // Each byte becomes one char of the same value, so 0x41 gives 'A'. Zero bytes
                     // stay in the string as '\0'.
-                    return SuccessFailResult<string>.createSuccessResult(new string(Array.ConvertAll<byte, char>(this.DogData, p => ((char)p))));
+                    return SuccessFailResult<string>.createSuccessResult(new string(Array.ConvertAll<byte, char>(this.DogData, p => (char)p)));
                 }
                 catch (Exception ex)
                 {
@@ -102,7 +102,7 @@ namespace SNHelper
             if (string.IsNullOrEmpty(pData)) return SuccessFailResult.createFailResult("写入软件狗数据不能为空");
             // Casting a char to byte keeps only its low 8 bits, so characters above 255 do not
             // round-trip through readDog_Str.
-            byte[] lData = Array.ConvertAll<char, byte>(pData.ToCharArray(), p => ((byte)p));
+            byte[] lData = Array.ConvertAll<char, byte>(pData.ToCharArray(), p => (byte)p);
             // Text longer than pLength is cut off. Shorter text leaves the rest of the buffer
             // zero, because setting DogBytes has just reallocated it.
             Array.Copy(lData, DogData, Math.Min(lData.Length, DogData.Length));
