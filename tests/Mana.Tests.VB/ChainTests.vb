@@ -5,7 +5,7 @@ Imports Xunit
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' S1 to S5: creating results, the chains, the legacy chains, the filters and the sub-item merges.
+''' Creating results, the chains, the legacy chains, the filters and the sub-item merges.
 ''' </summary>
 Public Class ChainTests
     Private ReadOnly mCalls As New List(Of String)

@@ -3,7 +3,7 @@ Imports Mana.ShareModule
 Imports Xunit
 
 ''' <summary>
-''' S6 to S8: conversions between the result kinds, YesNoResult, NextStepResult and OKCancelResult.
+''' Conversions between the result kinds, YesNoResult, NextStepResult and OKCancelResult.
 ''' </summary>
 Public Class ConversionTests
     <Fact>

@@ -4,7 +4,7 @@ Imports Newtonsoft.Json
 Imports Xunit
 
 ''' <summary>
-''' S9 to S12: progress, info text, extra data and the JSON form of results and parameters.
+''' Progress, info text, extra data and the JSON form of results and parameters.
 ''' </summary>
 Public Class InfoTests
 #Disable Warning BC40008

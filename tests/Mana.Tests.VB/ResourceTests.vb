@@ -3,7 +3,7 @@ Imports Mana.ShareModule
 Imports Xunit
 
 ''' <summary>
-''' S17: SupportResource and the attributes that read their text from TestResources.resx.
+''' SupportResource and the attributes that read their text from TestResources.resx.
 ''' </summary>
 Public Class ResourceTests
     <Fact>

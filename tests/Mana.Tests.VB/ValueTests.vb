@@ -3,7 +3,7 @@ Imports Mana.ShareModule
 Imports Xunit
 
 ''' <summary>
-''' S13 to S16: the value holders, EnumHelper, AssemblyHelper and PropertyInfoHelper.
+''' The value holders, EnumHelper, AssemblyHelper and PropertyInfoHelper.
 ''' </summary>
 Public Class ValueTests
     <Fact>

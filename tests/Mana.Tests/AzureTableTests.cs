@@ -7,7 +7,7 @@ using Xunit;
 namespace Mana.Tests
 {
     /// <summary>
-    /// A1 to A3, against the Azurite table service that the test command starts on loopback.
+    /// Common's table helpers, against the Azurite table service that the test command starts on loopback.
     /// </summary>
     public class AzureTableTests
     {

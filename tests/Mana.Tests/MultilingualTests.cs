@@ -9,7 +9,7 @@ using Xunit;
 namespace Mana.Tests
 {
     /// <summary>
-    /// M1 to M5: each test runs in a folder of its own and restores the folder and thread cultures.
+    /// Each test runs in a folder of its own and restores the folder and thread cultures.
     /// </summary>
     public class MultilingualTests : IDisposable
     {

@@ -4,7 +4,7 @@ using Xunit;
 namespace Mana.Tests
 {
     /// <summary>
-    /// W1 through the stand-in for the native dongle driver.
+    /// MyDog through the stand-in for the native dongle driver.
     /// </summary>
     public class MyDogTests
     {

@@ -5,7 +5,7 @@ using DogStatus = global::SuperDog.DogStatus;
 namespace Mana.SNHelper.Tests
 {
     /// <summary>
-    /// D1 and D2 on the SuperDog SDK's stand-in.
+    /// SuperDog's serial-number file, on the dongle SDK's stand-in.
     /// </summary>
     public class SNHelperTests
     {

@@ -7,7 +7,7 @@ using Xunit;
 namespace Mana.ShareModuleV201.Tests
 {
     /// <summary>
-    /// V1 to V4.
+    /// The handle, process and event-argument results and their C# bases.
     /// </summary>
     public class ShareModuleV201Tests
     {
