@@ -946,7 +946,7 @@ Public Class SuccessFailResult(Of TValue)
         r.mException = mException
         r.mCustomData = mCustomData
         r._Dictionary = Me._Dictionary
-        Return CType(r.getSelf(),OKCancelResult(Of TValue))
+        Return r.getSelf()
     End Function
 
     ''' <summary>
